@@ -377,6 +377,7 @@ Public Class Frm_Lab更新服務員
             End If
             MsgBoxA("更新遇到例外狀況，請連繫原廠。" & Enterkey & ex.Message, "訊息")
             Me.Close()
+            Return True
         End Try
 
     End Function
