@@ -19,7 +19,7 @@ Module Helpers
     End Function
 
     '顯示的表單，持有 Load 由參數 "PublicPath,DownloadUrl,CompanyName" 設定的欄位；
-    'Load 本身不執行，因為測試主機的命令列沒有這個參數
+    'Load 本身不執行，因為測試主機的命令列沒有這個參數；表單已顯示，如程式中按下按鈕時 (下載更新 會呼叫 Me.Show)
     Public Function NewForm(ByVal PublicPath As String, Optional ByVal DownloadUrl As String = "") As Lab更新服務員.Frm_Lab更新服務員
         Dim Form As New Lab更新服務員.Frm_Lab更新服務員
         GetType(Form).GetEvent("Load").RemoveEventHandler(Form, [Delegate].CreateDelegate(GetType(EventHandler), Form, "Frm_PWS更新服務員_Load"))
