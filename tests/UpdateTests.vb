@@ -33,13 +33,14 @@ Public Class UpdateTests
             Dim Form = FormAfterVersionFile(Site, PublicPath)
             Dim TempPath As String = GetField(Form, "TempPath")
             AnswerBoxes(Sub() Click(Form.Button3))
+            Dim Started = RunningLabPrint()
+            Started.ForEach(Sub(P) P.Kill())
+            Started.ForEach(Sub(P) P.WaitForExit())
+            Assert.NotEmpty(Started)
             Assert.Equal(12, FileVersionInfo.GetVersionInfo(PublicPath & "LabPrint.Net.exe").FilePrivatePart)
             Assert.False(File.Exists(TempPath & "LabPrint.Net"))
             Assert.False(File.Exists(TempPath & "LabPrint.Net.exe"))
             Assert.True(Form.IsDisposed)
-            Dim Started = RunningLabPrint()
-            Started.ForEach(Sub(P) P.Kill())
-            Assert.NotEmpty(Started)
         End Using
     End Sub
 
