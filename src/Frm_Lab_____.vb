@@ -179,6 +179,7 @@ Public Class Frm_Lab更新服務員
                     Me.Show()
                 End If
                 ListBox1.SelectedIndex = .Count - 1
+                If Message <> "" Then Exit Sub
                 My.Application.DoEvents()
 
                 Do

@@ -50,10 +50,10 @@ Public Class UpdateTests
             File.WriteAllText(Site.Folder & "LabPrint.Net.gz", "這不是 gzip 檔")
             Dim PublicPath As String = NewFolder()
             Dim Form = FormAfterVersionFile(Site, PublicPath)
+            '前一次更新複製失敗時留在暫存目錄的舊版
+            File.Copy(InOutputFolder("LabPrint.Net.exe"), GetField(Form, "TempPath") & "LabPrint.Net.exe")
             AnswerBoxes(Sub() Form.下載更新())
-            Dim Items = Form.ListBox1.Items.Cast(Of String).ToList()
-            Dim Failed As Integer = Items.FindIndex(Function(Item) Item.StartsWith("更新檔解壓縮失敗"))
-            Assert.InRange(Failed, 0, Items.IndexOf("複製檔案失敗。") - 1)
+            Assert.StartsWith("更新檔解壓縮失敗", Form.ListBox1.Items(Form.ListBox1.Items.Count - 1))
             Assert.False(File.Exists(PublicPath & "LabPrint.Net.exe"))
         End Using
     End Sub
