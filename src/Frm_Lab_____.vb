@@ -102,6 +102,7 @@ Public Class Frm_Lab更新服務員
                 Client.DownloadFile(DownloadUrl, destinationFileName) '下載配置檔
 
                 解析記錄檔() '取得要更新的版本與路徑
+                If VersionInfo2 = "" Or IsDisposed Then Exit Sub
                 DownLoadCompressFile = Path.GetFileNameWithoutExtension(NewFileDownloadPath)
                 VersionInfo1 = 取得應用程式版本號碼(ExeFilePathName)
                 If VersionInfo1 = "" Then
@@ -109,7 +110,7 @@ Public Class Frm_Lab更新服務員
                     .Add("更新失敗，請連繫原廠。")
                     Exit Sub
                 End If
-                If VersionInfo2 > VersionInfo1 Then
+                If New Version(VersionInfo2) > New Version(VersionInfo1) Then
                     .Add("搜尋到有新版本。")
                     .Add("您目前的版本:" & VersionInfo1)
                     .Add("新的版本:" & VersionInfo2)
