@@ -241,7 +241,7 @@ Public Class Frm_Lab更新服務員
             Dim DSecurity As System.Security.AccessControl.DirectorySecurity = DInfo.GetAccessControl
             '建立FileSystemAccessRule物件
             Dim DARule As New System.Security.AccessControl.FileSystemAccessRule _
-                ("Everyone", _
+                (System.Security.Principal.WindowsIdentity.GetCurrent().Name, _
                  System.Security.AccessControl.FileSystemRights.FullControl, _
                  System.Security.AccessControl.AccessControlType.Allow)
             '指定權限
