@@ -260,7 +260,6 @@ Public Class Frm_Lab更新服務員
             Using sr As StreamReader = File.OpenText(destinationFileName)
                 Dim s As String
                 Dim result() As String
-                Dim rowco As Integer = 0 '每一列
                 s = sr.ReadLine()
                 Do While Not s Is Nothing
 
@@ -274,7 +273,6 @@ Public Class Frm_Lab更新服務員
                         Me.Close()
                         Exit Sub
                     End Try
-                    rowco = rowco + 1
                     s = sr.ReadLine()
                 Loop
 
@@ -390,7 +388,6 @@ Public Class Frm_Lab更新服務員
         Cursor.Current = Cursors.WaitCursor
         Try
             Message = ""
-            Dim IsConnected As Boolean = False
             Application.DoEvents()
 
             If My.Computer.Network.IsAvailable = True Then
